@@ -22,8 +22,9 @@ Friend Class AppBootstrap
         BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings = Toolbox.JXSettings.GetJXSetting(System.IO.Path.Combine(My.Application.Info.DirectoryPath, StringTables.StringDecoder.GetDecodedString81()), False)
         ' If GetVar returns Nothing, CBool gives False and central settings stay off.
         Dim bUseCentral As Boolean = CBool(BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings.GetVar(StringTables.StringDecoder.GetDecodedString67(), GetType(Boolean), Nothing))
-        ' mJXSettings is assigned only when central settings are turned on. Otherwise it keeps
-        ' whatever value it already had.
+        ' mJXSettings starts as the local settings; central settings switch it to the settings file
+        ' in the server folder.
+        BrimeBex.PageSetupFix.md_Commands.mJXSettings = BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings
         If bUseCentral Then
             configFolderPath = CStr(BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings.GetVar(StringTables.StringDecoder.GetDecodedString68(), Nothing, Nothing))
             If System.IO.Directory.Exists(configFolderPath) Then
