@@ -19,8 +19,15 @@ Public Structure ObjectId
 End Structure
 
 Public Class DBObject
+    Implements IDisposable
 
     Friend Db As Database
+
+    ''' <summary>
+    ''' The host frees the native object here; the stand-in has none to free.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+    End Sub
 
     ''' <summary>
     ''' Opens the object for write: the open transaction keeps its state, so that an abort restores it.

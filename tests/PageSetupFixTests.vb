@@ -179,6 +179,7 @@ Public Class PageSetupFixTests
         Assert.Equal("Old*", JXSettings.GetJXSetting(serverFile, False).GetVar(BadPrintersPattern, Nothing, Nothing))
         Assert.Equal(True, ReadLocal(UseServerClient))
         Assert.Equal(server, ReadLocal(ServerPath))
+        Assert.Null(JXSettings.GetJXSetting(serverFile, False).GetVar(ServerPath, Nothing, Nothing))
         Assert.Equal("Office.pc3", ReadLocal(BadPrinters))
     End Sub
 

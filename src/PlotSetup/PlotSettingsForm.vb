@@ -29,8 +29,8 @@ Partial Class PlotSettingsForm
             If lastestRunVal.ToBinary <> Nothing Then mJXsettings.SetVar(LastUpdate, lastestRunVal.ToBinary)
             mJXsettings.SetVar(BadPrintersPattern, Me.UnpreferredPlotterTextBox.Text)
             mJXsettings.SetVar(BadStyleSheetsPattern, Me.UnpreferredStyleTextBox.Text)
-            mJXsettings.SetVar(UseServerClient, Me.ServerLoadCheckBox.Checked)
-            mJXsettings.SetVar(ServerPath, Me.ServerPathTextBox.Text)
+            mlocalJXsettings.SetVar(UseServerClient, Me.ServerLoadCheckBox.Checked)
+            mlocalJXsettings.SetVar(ServerPath, Me.ServerPathTextBox.Text)
         End If
     End Sub
 

@@ -310,6 +310,7 @@ Public Class md_Commands
                                             ' Returning here leaves the Using blocks without
                                             ' Commit, so changes made to earlier layouts in this
                                             ' run are rolled back and the drawing is not stamped.
+                                            newPs.Dispose()
                                             progress.Close()
                                             Return False
                                         End Try
@@ -343,7 +344,7 @@ Public Class md_Commands
                                                 mcache.Add(StringDecoder.GetDecodedString117())
                                             End If
                                         Catch ex2 As System.Exception
-                                            mcache.Add(StringDecoder.GetDecodedString118() & ex.Message)
+                                            mcache.Add(StringDecoder.GetDecodedString118() & ex2.Message)
                                             If newPs.PlotConfigurationName <> prefPlotter Then
                                                 ' Same one-time jump as above, taken when even the
                                                 ' search for a similar paper size failed.
@@ -351,6 +352,7 @@ Public Class md_Commands
                                             End If
                                             ' Skips the rest of this layout, including the style
                                             ' part, so ps keeps its plotter, paper and style.
+                                            newPs.Dispose()
                                             Continue For
                                         End Try
                                     End Try
@@ -410,6 +412,7 @@ Public Class md_Commands
                                         End Try
                                     End If
                                 End If
+                                newPs.Dispose()
                             Next
 
                         Catch ex As System.Exception
