@@ -11,7 +11,7 @@ Public Class md_Commands
 
     Public Shared mlocalJXSettings As JXSettings 'Local AutoCAD Settings
     ''' <summary>
-    ''' mJXSettings may be the same object as mlocalJXSettings, a settings file from the alert
+    ''' mJXSettings may be the same object as mlocalJXSettings, a settings file from the server
     ''' folder, or Nothing when that folder is missing.
     ''' </summary>
     Public Shared mJXSettings As JXSettings 'Settings in use (could also be the local settings)
@@ -78,19 +78,19 @@ Public Class md_Commands
             Exit Sub
         End If
 
-        ' mJXSettings starts as the local settings; an urgent alert switches it to a settings file
-        ' in the alert folder, or to Nothing when that folder is missing, which PageSetupFix
+        ' mJXSettings starts as the local settings; central settings switch it to a settings file
+        ' in the server folder, or to Nothing when that folder is missing, which PageSetupFix
         ' reports before stopping.
         mJXSettings = mlocalJXSettings
 
         'Local AutoCAD Settings
-        Dim urgentAlert As Boolean = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString67(), GetType(Boolean), Nothing)
+        Dim bUseCentral As Boolean = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString67(), GetType(Boolean), Nothing)
 
-        If urgentAlert Then
-            Dim pathAlert As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+        If bUseCentral Then
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
 
-            If Directory.Exists(pathAlert) Then
-                mJXSettings = JXSettings.GetJXSetting(Path.Combine(pathAlert, StringDecoder.GetDecodedString77()), False)
+            If Directory.Exists(configFolderPath) Then
+                mJXSettings = JXSettings.GetJXSetting(Path.Combine(configFolderPath, StringDecoder.GetDecodedString77()), False)
             Else
                 mJXSettings = Nothing
             End If
@@ -184,8 +184,8 @@ Public Class md_Commands
         If AppBootstrap.License.CheckLicenseOrTrial(auto, 0, False) <> AppBootstrap.ConfigPath Then
             Return False
         ElseIf mJXSettings Is Nothing Then
-            Dim clar As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
-            MessageBox.Show(StringDecoder.GetDecodedString78() & clar, StringDecoder.GetDecodedString10())
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+            MessageBox.Show(StringDecoder.GetDecodedString78() & configFolderPath, StringDecoder.GetDecodedString10())
             Return False
         Else
             ' Messages queued in mcache are printed by WriteCache on the next Idle event, after
@@ -577,8 +577,8 @@ Public Class md_Commands
     Public Function lisp_LatestChangeDate(ByVal args As ResultBuffer) As Object
 
         If mJXSettings Is Nothing Then
-            Dim clar As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
-            MessageBox.Show(StringDecoder.GetDecodedString78() & clar, StringDecoder.GetDecodedString10())
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+            MessageBox.Show(StringDecoder.GetDecodedString78() & configFolderPath, StringDecoder.GetDecodedString10())
             Return New TypedValue(LispDataType.Nil)
         End If
 
@@ -622,8 +622,8 @@ Public Class md_Commands
     Public Function lisp_ChangePlotter(ByVal args As ResultBuffer) As TypedValue
 
         If mJXSettings Is Nothing Then
-            Dim clar As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
-            MessageBox.Show(StringDecoder.GetDecodedString78() & clar, StringDecoder.GetDecodedString10())
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+            MessageBox.Show(StringDecoder.GetDecodedString78() & configFolderPath, StringDecoder.GetDecodedString10())
             Return New TypedValue(LispDataType.Nil)
         End If
 
@@ -653,8 +653,8 @@ Public Class md_Commands
     Public Function lisp_ChangeStyle(ByVal args As ResultBuffer) As TypedValue
 
         If mJXSettings Is Nothing Then
-            Dim clar As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
-            MessageBox.Show(StringDecoder.GetDecodedString78() & clar, StringDecoder.GetDecodedString10())
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+            MessageBox.Show(StringDecoder.GetDecodedString78() & configFolderPath, StringDecoder.GetDecodedString10())
             Return New TypedValue(LispDataType.Nil)
         End If
 
@@ -687,8 +687,8 @@ Public Class md_Commands
         Commons1.Activate(StringDecoder.GetDecodedString84())
 
         If mJXSettings Is Nothing Then
-            Dim clar As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
-            MessageBox.Show(StringDecoder.GetDecodedString78() & clar, StringDecoder.GetDecodedString10())
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+            MessageBox.Show(StringDecoder.GetDecodedString78() & configFolderPath, StringDecoder.GetDecodedString10())
             Return New TypedValue(LispDataType.Nil)
         End If
 
@@ -726,8 +726,8 @@ Public Class md_Commands
         Commons1.Activate(StringDecoder.GetDecodedString84())
 
         If mJXSettings Is Nothing Then
-            Dim clar As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
-            MessageBox.Show(StringDecoder.GetDecodedString78() & clar, StringDecoder.GetDecodedString10())
+            Dim configFolderPath As String = mlocalJXSettings.GetVar(StringDecoder.GetDecodedString68(), Nothing, Nothing)
+            MessageBox.Show(StringDecoder.GetDecodedString78() & configFolderPath, StringDecoder.GetDecodedString10())
             Return New TypedValue(LispDataType.Nil)
         End If
 
