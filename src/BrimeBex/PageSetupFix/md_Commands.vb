@@ -295,8 +295,8 @@ Public Class md_Commands
                                     End Try
 
                                     If mustReplace Then
-1:
-                                        ' Reached in order or by GoTo 1 from the paper-size
+ReplacePlotter:
+                                        ' Reached in order or by GoTo ReplacePlotter from the paper-size
                                         ' fallback below, which sends a layout here to switch to
                                         ' the preferred plotter when its current plotter has no
                                         ' matching paper.
@@ -336,7 +336,7 @@ Public Class md_Commands
                                                     ' The jump happens only while newPs is not yet on
                                                     ' the preferred plotter, so each layout jumps back
                                                     ' at most once and cannot loop.
-                                                    GoTo 1
+                                                    GoTo ReplacePlotter
                                                 End If
                                             Else
                                                 mcache.Add(StringDecoder.GetDecodedString116() & ps.CanonicalMediaName & StringDecoder.GetDecodedString110() & Plot.GetPapersizeLocale(similar, ps) & StringDecoder.GetDecodedString111())
@@ -348,7 +348,7 @@ Public Class md_Commands
                                             If newPs.PlotConfigurationName <> prefPlotter Then
                                                 ' Same one-time jump as above, taken when even the
                                                 ' search for a similar paper size failed.
-                                                GoTo 1
+                                                GoTo ReplacePlotter
                                             End If
                                             ' Skips the rest of this layout, including the style
                                             ' part, so ps keeps its plotter, paper and style.
