@@ -600,19 +600,15 @@ ReplacePlotter:
 
         Catch ex As System.Exception
 
-            Dim nulldt As DateTime = GetLatestChangeDate()
+            Dim storedDate As DateTime = GetLatestChangeDate()
             ' A stored value of 0 means no date was ever set, so nil is returned.
-            If nulldt.ToBinary = 0 Then
+            If storedDate.ToBinary = 0 Then
                 Return New TypedValue(LispDataType.Nil)
             End If
 
-            Dim intday As Integer = nulldt.Day
-            Dim intmonth As Integer = nulldt.Month
-            Dim intyear As Integer = nulldt.Year
-
-            Return New ResultBuffer(New TypedValue(LispDataType.Int16, intday),
-                                    New TypedValue(LispDataType.Int16, intmonth),
-                                    New TypedValue(LispDataType.Int16, intyear))
+            Return New ResultBuffer(New TypedValue(LispDataType.Int16, storedDate.Day),
+                                    New TypedValue(LispDataType.Int16, storedDate.Month),
+                                    New TypedValue(LispDataType.Int16, storedDate.Year))
 
         End Try
 
@@ -635,8 +631,7 @@ ReplacePlotter:
             ' Only a text argument is stored; with no argument the Catch returns the current value
             ' unchanged.
             If arg.TypeCode = LispDataType.Text Then
-                Dim s As String = TryCast(arg.Value, String)
-                mJXSettings.SetVar(StringDecoder.GetDecodedString62(), s)
+                mJXSettings.SetVar(StringDecoder.GetDecodedString62(), arg.Value)
                 SaveSettings()
                 Return arg
             Else
@@ -666,8 +661,7 @@ ReplacePlotter:
             ' Only a text argument is stored; with no argument the Catch returns the current value
             ' unchanged.
             If arg.TypeCode = LispDataType.Text Then
-                Dim s As String = TryCast(arg.Value, String)
-                mJXSettings.SetVar(StringDecoder.GetDecodedString63(), s)
+                mJXSettings.SetVar(StringDecoder.GetDecodedString63(), arg.Value)
                 SaveSettings()
                 Return arg
             Else
