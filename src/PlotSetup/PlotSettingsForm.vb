@@ -4,8 +4,8 @@ Imports BrimeBex.Commons1
 Imports BrimeBex
 Namespace PlotSetup
 Partial Class PlotSettingsForm
-    Dim lastestRunVal As Date
-    Dim writeToTempFiles As Boolean
+    Dim latestChangeVal As Date
+    Dim changingByCode As Boolean
     Private Sub CancelButton_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
         Me.Close()
     End Sub
@@ -26,7 +26,7 @@ Partial Class PlotSettingsForm
             If StyleList.SelectedItem IsNot Nothing Then mJXsettings.SetVar(BadStyleSheets, StyleList.SelectedItem)
             ' A Date left at its default gives ToBinary 0, so the date is only written after Set
             ' as Latest Change Date was clicked.
-            If lastestRunVal.ToBinary <> Nothing Then mJXsettings.SetVar(LastUpdate, lastestRunVal.ToBinary)
+            If latestChangeVal.ToBinary <> Nothing Then mJXsettings.SetVar(LastUpdate, latestChangeVal.ToBinary)
             mJXsettings.SetVar(BadPrintersPattern, Me.UnpreferredPlotterTextBox.Text)
             mJXsettings.SetVar(BadStyleSheetsPattern, Me.UnpreferredStyleTextBox.Text)
             mlocalJXsettings.SetVar(UseServerClient, Me.ServerLoadCheckBox.Checked)
@@ -65,17 +65,17 @@ Partial Class PlotSettingsForm
             StyleList.Items.Add(str)
         Next
 
-        Dim lastestRun As Date = BrimeBex.PageSetupFix.md_Commands.ReadDateFromDrawing(Nothing)
-        If lastestRun.ToBinary <> Nothing Then LastRunTextBox.Text = lastestRun.ToLongTimeString _
-            & ProjectResources.byText & lastestRun.ToLongDateString()
+        Dim lastRun As Date = BrimeBex.PageSetupFix.md_Commands.ReadDateFromDrawing(Nothing)
+        If lastRun.ToBinary <> Nothing Then LastRunTextBox.Text = lastRun.ToLongTimeString _
+            & ProjectResources.byText & lastRun.ToLongDateString()
 
-        writeToTempFiles = True 'True while the setting is changed by code, not by the user.
+        changingByCode = True 'True while the setting is changed by code, not by the user.
 
         ' Read from the local settings, because mJXsettings may point at the server file.
         Me.ServerLoadCheckBox.Checked = mlocalJXsettings.GetVar(UseServerClient, Nothing, Nothing)
         Me.ServerPathTextBox.Text = mlocalJXsettings.GetVar(ServerPath, Nothing, Nothing)
 
-        writeToTempFiles = False
+        changingByCode = False
 
         updateControls()
     End Sub
@@ -139,9 +139,9 @@ Partial Class PlotSettingsForm
     End Sub
 
     Private Sub SetDateButton_Click(sender As Object, e As EventArgs) Handles SetDateButton.Click
-        lastestRunVal = Now()
-        Me.LatestChangeTextBox.Text = lastestRunVal.ToLongTimeString _
-            & ProjectResources.byText & lastestRunVal.ToLongDateString
+        latestChangeVal = Now()
+        Me.LatestChangeTextBox.Text = latestChangeVal.ToLongTimeString _
+            & ProjectResources.byText & latestChangeVal.ToLongDateString
     End Sub
 
     Private Sub ActivateButton_Click(sender As Object, e As EventArgs) Handles ActivateButton.Click
@@ -152,8 +152,8 @@ Partial Class PlotSettingsForm
         ' Guards against re-entry. Setting the check box from code (on load, or from the browse
         ' button) raises this event, and the flag stops that from saving and reloading a second
         ' time.
-        If writeToTempFiles Then Exit Sub
-        writeToTempFiles = True
+        If changingByCode Then Exit Sub
+        changingByCode = True
         ' Saves the edits into the settings source that is active now, before mJXsettings is
         ' switched to another source below.
         saveSettings()
@@ -173,18 +173,18 @@ Partial Class PlotSettingsForm
             End If
         End If
         updateControls()
-        writeToTempFiles = False
+        changingByCode = False
 
 
     End Sub
 
     Private Sub BrowseButton_Click(sender As Object, e As EventArgs) Handles BrowseButton.Click
-        Dim openFileDialog1 As New FolderBrowserDialog()
+        Dim folderDialog As New FolderBrowserDialog()
 
-        openFileDialog1.Description = cServerLocationsMessage
+        folderDialog.Description = cServerLocationsMessage
 
-        If (openFileDialog1.ShowDialog() = DialogResult.OK) Then
-            Dim serverP As String = openFileDialog1.SelectedPath
+        If (folderDialog.ShowDialog() = DialogResult.OK) Then
+            Dim serverP As String = folderDialog.SelectedPath
             ' Stored first because the change handler reads the path back from the local settings,
             ' not from the text box.
             mlocalJXsettings.SetVar(ServerPath, serverP)
