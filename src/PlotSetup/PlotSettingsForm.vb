@@ -198,6 +198,7 @@ Partial Class PlotSettingsForm
             End If
 
         End If
+        folderDialog.Dispose()
 
     End Sub
 End Class
