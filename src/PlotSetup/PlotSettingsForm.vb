@@ -109,7 +109,6 @@ Partial Class PlotSettingsForm
         Me.UnpreferredPlotterTextBox.Text = mJXsettings.GetVar(BadPrintersPattern, GetType(String), Nothing)
         Me.UnpreferredStyleTextBox.Text = mJXsettings.GetVar(BadStyleSheetsPattern, GetType(String), Nothing)
 
-        latestVal = ProjectResources.cNoneText
         latestVal = mJXsettings.GetVar(BadStyleSheets, GetType(String), Nothing)
         If latestVal <> ProjectResources.cNoneText Then
             Try
