@@ -7,9 +7,6 @@ Friend Class AppBootstrap
 
     Friend Shared ConfigPath As String = StringTables.StringDecoder.GetDecodedString80()
 
-    Public Shared Sub Placeholder()
-    End Sub
-
     Public Shared Sub Initialize()
 
         ' The shared libraries are activated first, before any of their members below are called.
@@ -20,13 +17,13 @@ Friend Class AppBootstrap
 
         Dim configFolderPath As String
         BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings = Toolbox.JXSettings.GetJXSetting(System.IO.Path.Combine(My.Application.Info.DirectoryPath, StringTables.StringDecoder.GetDecodedString81()), False)
-        ' If GetVar returns Nothing, CBool gives False and central settings stay off.
-        Dim bUseCentral As Boolean = CBool(BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings.GetVar(StringTables.StringDecoder.GetDecodedString67(), GetType(Boolean), Nothing))
+        ' If GetVar returns Nothing, bUseCentral is False and central settings stay off.
+        Dim bUseCentral As Boolean = BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings.GetVar(StringTables.StringDecoder.GetDecodedString67(), GetType(Boolean), Nothing)
         ' mJXSettings starts as the local settings; central settings switch it to the settings file
         ' in the server folder.
         BrimeBex.PageSetupFix.md_Commands.mJXSettings = BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings
         If bUseCentral Then
-            configFolderPath = CStr(BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings.GetVar(StringTables.StringDecoder.GetDecodedString68(), Nothing, Nothing))
+            configFolderPath = BrimeBex.PageSetupFix.md_Commands.mlocalJXSettings.GetVar(StringTables.StringDecoder.GetDecodedString68(), Nothing, Nothing)
             If System.IO.Directory.Exists(configFolderPath) Then
                 BrimeBex.PageSetupFix.md_Commands.mJXSettings = Toolbox.JXSettings.GetJXSetting(System.IO.Path.Combine(configFolderPath, StringTables.StringDecoder.GetDecodedString77()), False)
             Else
@@ -60,8 +57,7 @@ Friend Class AppBootstrap
     ''' </summary>
     Friend Shared Function GetAssemblyInfo() As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo
         Dim executionAssembly As System.Reflection.Assembly = System.Reflection.Assembly.GetExecutingAssembly()
-        Dim assemInfo As New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(executionAssembly)
-        Return assemInfo
+        Return New Microsoft.VisualBasic.ApplicationServices.AssemblyInfo(executionAssembly)
     End Function
 End Class
 End Namespace
